@@ -327,7 +327,7 @@ lblcolumn:
                     '時間_溶解_1
                     Call MclsStr.addCsv(strLine(lngNo), MclsStr.getCsvNumber(MclsDb.getStringValue(MclsRs, "TIME_MELT1"), ""))
                     '薬品量_溶解_1
-                    Call MclsStr.addCsv(strLine(lngNo), MclsStr.getCsvNumber(MclsDb.getStringValue(MclsRs, "CHEMICALS_SHIP_WP"), ""))
+                    Call MclsStr.addCsv(strLine(lngNo), MclsStr.getCsvNumber(MclsDb.getStringValue(MclsRs, "CHEMICALS_MELT1"), ""))
                     '電流量_溶解_1
                     Call MclsStr.addCsv(strLine(lngNo), MclsStr.getCsvNumber(MclsDb.getStringValue(MclsRs, "TIME_CHEMICALS_MELT1"), ""))
                     '容量_溶解_M/P
@@ -347,7 +347,7 @@ lblcolumn:
                     '薬品量_溶解_2
                     Call MclsStr.addCsv(strLine(lngNo), MclsStr.getCsvNumber(MclsDb.getStringValue(MclsRs, "VOLUME_MELT2"), ""))
                     '電流量_溶解_2
-                    Call MclsStr.addCsv(strLine(lngNo), MclsStr.getCsvNumber(MclsDb.getStringValue(MclsRs, "TIME_SEND"), ""))
+                    Call MclsStr.addCsv(strLine(lngNo), MclsStr.getCsvNumber(MclsDb.getStringValue(MclsRs, "AMPERE_MELT2"), ""))
                     '容量_溶解_2
                     Call MclsStr.addCsv(strLine(lngNo), MclsStr.getCsvNumber(MclsDb.getStringValue(MclsRs, "CHEMICALS_MELT2"), ""))
                     '時間_送液
@@ -520,7 +520,7 @@ lblError:
 
         If Not lrptInit(rPudtInf) Then
 
-            Exit Function
+            GoTo lblError
         End If
 
         '
@@ -540,7 +540,7 @@ lblError:
         ' 開始処理
         '
         If Not lrptOpenGroup(rPudtInf) Then
-            Exit Function
+            GoTo lblError
         End If
         '
         '   日付部
@@ -568,13 +568,13 @@ lblError:
             Case "0"
 
                 If Not lrptRunOutput(rPudtInf) Then
-                    Exit Function
+                    GoTo lblError
                 End If
 
             Case "1"
 
                 If Not lrptRunPreview(rPudtInf) Then
-                    Exit Function
+                    GoTo lblError
                 End If
 
         End Select

@@ -17,8 +17,8 @@ Public Class NSPR5110Tests
         Next
         Output("psql", "-q", "-v", "ON_ERROR_STOP=1", "-h", "localhost", "-U", "ksp", "-d", "ksp", "-c",
                "DELETE FROM T_BATCH WHERE DATE_INPUT BETWEEN '2004-03-23' AND '2004-03-25';" &
-               "INSERT INTO T_BATCH (DATE_INPUT, NO_BATCH, NAME_STAFF, TIME_SHIP_WP, TIME_MELT1, TIME_NEUTRALIZE, TIME_MELT2, TIME_SEND)" &
-               " VALUES ('2004-03-23', 1, '山田', 10, 20, 30, 40, 5);" &
+               "INSERT INTO T_BATCH (DATE_INPUT, NO_BATCH, NAME_STAFF, TIME_SHIP_WP, TIME_MELT1, TIME_NEUTRALIZE, TIME_MELT2, TIME_SEND," &
+               " CHEMICALS_SHIP_WP, CHEMICALS_MELT1, AMPERE_MELT2) VALUES ('2004-03-23', 1, '山田', 10, 20, 30, 40, 5, 1.5, 2.5, 7);" &
                "INSERT INTO T_BATCH (DATE_INPUT, NO_BATCH, COMMENT1, COMMENT2, COMMENT3) VALUES ('2004-03-23', 3, 'c1', 'c2', 'c3');" &
                "INSERT INTO T_BATCH (DATE_INPUT, NO_BATCH, NAME_STAFF) VALUES ('2004-03-24', 2, '佐藤'), ('2004-03-24', 41, '鈴木');")
     End Sub
@@ -82,6 +82,9 @@ Public Class NSPR5110Tests
         Next
         ' Batch 1 on row 6, with its charge time summed; row 7 has only its number, as batch 2 is another day's.
         Assert.Equal({"山田", "", "105"}, rows(5).Skip(2).Take(3))
+        ' The first melt's chemicals in column 14, the second melt's ampere in column 24.
+        Assert.Equal("2.5", rows(5)(13))
+        Assert.Equal("7", rows(5)(23))
         Assert.All(rows(6).Skip(2), Sub(cell) Assert.Equal("", cell))
         ' Batch 3 on row 8, its comments in columns 27 to 29.
         Assert.Equal({"c1", "c2", "c3"}, rows(7).Skip(26).Take(3))
