@@ -166,19 +166,19 @@ lblError:
     '
     Private Function lselectRecords(ByRef rPudtInf As LU_RPTINFO) As Boolean
 
-        Dim library As String
+        Dim strQueryParams As String
 
         On Error GoTo lblError
 
         ' The order of the query parameters (mode, year, month, day) must match the order the
         ' query expects for this program ID and lselectRecords.
-        library = MclsStr.addParam(vbNullString, rPudtInf.strPrintMode)
-        library = MclsStr.addParam(library, rPudtInf.stryearfr)
-        library = MclsStr.addParam(library, rPudtInf.strmonthfr)
-        library = MclsStr.addParam(library, rPudtInf.strdayfr)
+        strQueryParams = MclsStr.addParam(vbNullString, rPudtInf.strPrintMode)
+        strQueryParams = MclsStr.addParam(strQueryParams, rPudtInf.stryearfr)
+        strQueryParams = MclsStr.addParam(strQueryParams, rPudtInf.strmonthfr)
+        strQueryParams = MclsStr.addParam(strQueryParams, rPudtInf.strdayfr)
 
 
-        If Not MclsDb.openResultsetFile(MclsRs, MC_PID, "lselectRecords", library) Then
+        If Not MclsDb.openResultsetFile(MclsRs, MC_PID, "lselectRecords", strQueryParams) Then
             Call lsetError(MclsDb.getLastError(), "lselectRecords")
             Exit Function
         End If
