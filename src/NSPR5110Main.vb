@@ -194,15 +194,12 @@ lblError:
     '
     Private Function lrptInit(ByRef rPudtInf As LU_RPTINFO) As Boolean
 
-        Dim strTmp As String
-
         If Not MclsRpt.initReport(rPudtInf.udtRpt, MC_PID) Then
             Exit Function
         End If
 
-        strTmp = "blank"
         ' strPage receives the page-break setting, which putCmdNewPage uses when the report opens.
-        If Not MclsRpt.getDefString(rPudtInf.udtRpt, "define", strTmp, rPudtInf.strPage) Then
+        If Not MclsRpt.getDefString(rPudtInf.udtRpt, "define", "blank", rPudtInf.strPage) Then
             GoTo lblError
         End If
 
