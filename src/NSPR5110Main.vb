@@ -262,17 +262,12 @@ lblError:
         Dim strLine(39) As String
         Dim strField As String
 
-        lngIndex = 0
-
-lblcolumn:
-
         '明細項目編集
-        lngIndex = 0
         For lngIndex = 0 To 39
 
             ' Every row starts with its 1-based row number. A row with no batch still prints its
             ' number.
-            strLine((lngIndex)) = MclsStr.getCsvNumber(lngIndex + 1, "")
+            strLine(lngIndex) = MclsStr.getCsvNumber(lngIndex + 1, "")
 
             ' Once the end of the recordset is reached, lngNo is no longer reloaded. It keeps
             ' dropping by one on each pass, so no later row can match.
