@@ -502,9 +502,6 @@ lblError:
     '
     Private Function lprintReport(ByRef rPudtInf As LU_RPTINFO) As Boolean
 
-        Dim lngPage As Integer
-        lngPage = 0
-
         '-----2004/3/23 追加ここから------------------------------------------
         Dim strStaff As String
         Dim intStaff_cnt As Integer
